@@ -31,6 +31,10 @@ Partial Public Class GDS
         Listener.Start()
         AcceptingThread.Start()
     End Sub
+    Public Sub [Stop]()
+        'Stops the listener.
+        Listener.Stop()
+    End Sub
     Public Function ReturnClients() As List(Of String)
         'Returns a list of clients.
         Return ClientHandler.ReturnIPList
