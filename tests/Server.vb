@@ -52,6 +52,7 @@ Module Server
     ''' Connects from its own loopback address, which the server knows the client by.
     ''' </summary>
     Public Function Connect(ByVal IP As String) As TcpClient
+        ' Reading Instance starts the shared server on first use.
         Dim Started As GDS.GDS.GDS = Instance
         Dim Client As New TcpClient(New IPEndPoint(IPAddress.Parse(IP), 0)) With {.ReceiveTimeout = 10000}
         Client.Connect(IPAddress.Loopback, 666)
