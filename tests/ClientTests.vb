@@ -24,6 +24,11 @@ Public Class ClientTests
         Dim Record As New GDS.Pokemon.PokemonTextReader(Path.Combine(Folder, "CustomTextFiles", IDOf(PkmFile("pikachu_encrypted.pkm")) & ".txt"))
         Assert.Equal("127.0.0.3", Record.UploaderIP)
         Assert.Equal(PkmFile("pikachu.pkm"), File.ReadAllBytes(Record.Path))
+        ' A prefix drawn twice is drawn again at the same length.
+        Dim Prefixes As New GDS.Pokemon.RandomStringMaker()
+        For i As Integer = 1 To 300
+            Assert.Equal(2, Prefixes.GenerateString(2).Length)
+        Next
     End Sub
 
     <Fact>

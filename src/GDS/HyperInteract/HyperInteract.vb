@@ -93,7 +93,6 @@ Namespace GDS.HyperInteract
             With New PokeHack.Pokemon(data)
                 NewPokemon.PokemonName = If(.IsNicknamed, String.Format("{0}_{1}", .Name, .Nickname), .Name)
             End With
-            NewPokemon.PokemonName = New PokeHack.Pokemon(data).Name
 
             ' Data whose computed ID already exists is not saved again.
             If PHandler.CheckForExistingPokemon(NewPokemon.ID) = False Then

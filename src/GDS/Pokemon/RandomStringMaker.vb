@@ -22,10 +22,11 @@ Namespace GDS.Pokemon
 			If length > 0 Then
 				sb.Append(ListChars(Rnd.[Next](0, ListChars.Count)))
 
-				' The first pass brings the string to exactly length characters. The loop repeats
+				' Each pass draws a new string of exactly length characters. The loop repeats
 				' only while the result matches one this instance has already returned.
 				While History.Contains(sb.ToString()) OrElse sb.Length < length
-					For i As Integer = 1 To length - 1
+					sb.Clear()
+					For i As Integer = 1 To length
 						sb.Append(ListChars(Rnd.[Next](0, ListChars.Count)))
 					Next
 				End While
