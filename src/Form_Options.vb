@@ -38,10 +38,7 @@ Public Class Form_Options
         CTS.RefreshSearcher()
     End Sub
 
-    ''' <summary>
-    ''' The Handles clause binds this to btn_print, whatever the method name says.
-    ''' </summary>
-    Private Sub Button1_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_print.MouseEnter
+    Private Sub btn_print_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_print.MouseEnter
         rtb_descriptions.Text = "Print to the log the size of the Search Engine."
     End Sub
 
