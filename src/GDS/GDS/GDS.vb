@@ -10,9 +10,9 @@ Imports DLL
 Namespace GDS.GDS
 Partial Public Class GDS
 #Region "Variables"
-    Private WithEvents ClientHandler As Global.GlobalDistributionServer.GDS.Client.ClientHandler = New Global.GlobalDistributionServer.GDS.Client.ClientHandler
-    Private WithEvents ReportHandler As Global.GlobalDistributionServer.GDS.Reports.ReportHandler = New Global.GlobalDistributionServer.GDS.Reports.ReportHandler
-    Private SearchHandler As Global.GlobalDistributionServer.GDS.SearchEngine.SearchHandler = New Global.GlobalDistributionServer.GDS.SearchEngine.SearchHandler
+    Private WithEvents ClientHandler As New ClientHandler
+    Private WithEvents ReportHandler As New Reports.ReportHandler
+    Private SearchHandler As New SearchHandler
     Private ReservationHandler As New ReservationHandler
     ''' <summary>
     ''' Background thread, so it does not keep the process alive once the form closes.
