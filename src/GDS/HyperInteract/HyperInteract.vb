@@ -12,8 +12,8 @@ Namespace GDS.HyperInteract
             ''' Expects each stored file to hold four lines in this order: name, ID, path, IP. A
             ''' shorter file leaves the later fields as Nothing.
             ''' </summary>
-            Public Sub New(ByVal [file] As String)
-                Using SR As New StreamReader([file])
+            Public Sub New(ByVal file As String)
+                Using SR As New StreamReader(file)
                     Me.Name = SR.ReadLine
                     Me.ID = SR.ReadLine
                     Me.Path = SR.ReadLine
@@ -107,7 +107,7 @@ Namespace GDS.HyperInteract
                 File.Delete(PathToReservedFile)
             Else
                 ' A missing reservation is reported as an error, not ignored.
-                Dim Err As New GDSException.GlobalDistributionException(Environment.StackTrace.ToString)
+                Dim Err As New GDSException.GlobalDistributionException(Environment.StackTrace)
                 Err.Origin = "HyperInteract.HyperInteract.DeleteReservation(" & IP & ")"
                 Throw Err
             End If

@@ -41,11 +41,11 @@ Namespace GDS.Pokemon
 		End Property
 		Private _IName As String
 
-		Public Sub New(ByVal [file] As String)
+		Public Sub New(ByVal file As String)
 			' A missing file throws GlobalDistributionException, and Origin does not include the
 			' path.
-			If IO.File.Exists([file]) Then
-				Using SR As StreamReader = New StreamReader([file])
+			If IO.File.Exists(file) Then
+				Using SR As New StreamReader(file)
 					' The order must match the writer. If the file has fewer lines, ReadLine
 					' returns Nothing for the missing ones.
 					_Name = SR.ReadLine()

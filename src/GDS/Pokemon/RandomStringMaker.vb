@@ -20,14 +20,14 @@ Namespace GDS.Pokemon
 			Dim Rnd As New Random()
 			Dim sb As New StringBuilder()
 			If length > 0 Then
-				sb.Append(ListChars(Rnd.[Next](0, ListChars.Count)))
+				sb.Append(ListChars(Rnd.Next(0, ListChars.Count)))
 
 				' Each pass draws a new string of exactly length characters. The loop repeats
 				' only while the result matches one this instance has already returned.
 				While History.Contains(sb.ToString()) OrElse sb.Length < length
 					sb.Clear()
 					For i As Integer = 1 To length
-						sb.Append(ListChars(Rnd.[Next](0, ListChars.Count)))
+						sb.Append(ListChars(Rnd.Next(0, ListChars.Count)))
 					Next
 				End While
 
